@@ -1,0 +1,4 @@
+Namespace Cylaza.Mediware.CAS.Domain
+    Public Class PAssessmentBLL
+    End Class
+End Namespace
