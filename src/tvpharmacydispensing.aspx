@@ -10,12 +10,49 @@
         #divDispensing { display: none; position: fixed; top: 10%; left: 10%; width: 80%; min-height: 320px; padding: 10px; background: #fff; z-index: 11; }
         #divOutletList { display: none; position: absolute; background: #fff; border: 1px solid #999; z-index: 5; }
         #divOutletList ul { list-style: none; margin: 0; padding: 4px; }
-        #divMessage { display: none; font-weight: bold; margin: 6px 0; }
+        #divMessage { display: none; position: relative; z-index: 12; font-weight: bold; margin: 6px 0; background: #fff; }
     </style>
     <script type="text/javascript">
         function ShowError(kind, text) {
             $('#divMessage').text(kind + ': ' + text).css('color', kind == 'Info' ? 'green' : 'red').show();
         }
+
+        function PageMethod(name, paramData, done) {
+            $.ajax({ type: 'POST', url: location.pathname + '/' + name, data: JSON.stringify({ paramData: paramData }),
+                contentType: 'application/json; charset=utf-8', dataType: 'json', success: function (r) { done(r.d); } });
+        }
+
+        function InsertOutlet(description, code) {
+            $('#txtOutlet').val(description);
+            $('#hdnOutlet').val(code);
+            $('#divOutletList').hide();
+            $('#btndummy').click();
+        }
+
+        function SaveDispense() {
+            if ($('#chkDispensed').is(':checked')) $('#btnTempSave').click();
+            return false;
+        }
+
+        function CloseDispense() {
+            $('#divDispensing').hide();
+            $('#divBackground').hide();
+            return false;
+        }
+
+        $(function () {
+            $('#txtOutlet').on('keyup', function () {
+                PageMethod('LoadAjax', { Type: 'Outlet', sFilter: $(this).val() }, function (list) {
+                    $('#divOutletList').html(list).toggle(list != '');
+                });
+            });
+            $(document).on('click', '#btnclptnt', function () {
+                PageMethod('CallDispense', { ptno: $('#hdnPTNo').val(), room: $('#ddlRooms').val(), token: $('#hdnTokenNo').val(), bmcslno: $('#hidbmcslno').val() },
+                    function (result) { if (result == 'S') ShowError('Info', 'Patient Called'); else ShowError('Error', 'Error on Calling'); });
+            });
+            $(document).on('click', '#btSave', SaveDispense);
+            $(document).on('click', '#btnClose', CloseDispense);
+        });
     </script>
 </head>
 <body>
