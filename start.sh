@@ -7,12 +7,11 @@ root=$PWD
 run=$root/.run
 port=${PORT:-8088}
 mkdir -p "$run"
-export MONO_IOMAP=all
 
 dotnet build src/App.vbproj -nologo -v q
 [ -f src/node_modules/jquery/dist/jquery.min.js ] || npm install --prefix src --no-save --no-package-lock jquery@3.7.1
 
-[ -d "$run/db" ] || mariadb-install-db --datadir="$run/db" --user=root > "$run/db-install.log"
+[ -d "$run/db" ] || mariadb-install-db --datadir="$run/db" --user=root > "$run/db-install.log" 2>&1
 mariadbd --datadir="$run/db" --user=root --socket="$run/db.sock" --port=3307 --bind-address=127.0.0.1 > "$run/db.log" 2>&1 &
 echo $! > "$run/db.pid"
 for i in $(seq 60); do mariadb-admin --socket="$run/db.sock" ping > /dev/null 2>&1 && break; sleep 1; done

@@ -51,7 +51,7 @@ Public Class Site
         Return Text.Json.JsonDocument.Parse(Await response.Content.ReadAsStringAsync()).RootElement.GetProperty("d").ToString()
     End Function
 
-    Public Shared Function Attribute(tag As String, attributeName As String) As String
+    Private Shared Function Attribute(tag As String, attributeName As String) As String
         Dim found As Match = Regex.Match(tag, "\s" & attributeName & "=""([^""]*)""")
         Return If(found.Success, WebUtility.HtmlDecode(found.Groups(1).Value), Nothing)
     End Function
