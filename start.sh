@@ -5,7 +5,6 @@ set -e
 cd "$(dirname "$0")"
 root=$PWD
 run=$root/.run
-port=${PORT:-8088}
 mkdir -p "$run"
 
 dotnet build src/App.vbproj -nologo -v q
@@ -34,7 +33,7 @@ http {
     client_body_temp_path $run/nginx-body;
     fastcgi_temp_path $run/nginx-fastcgi;
     server {
-        listen 127.0.0.1:$port;
+        listen 127.0.0.1:8088;
         root $root/src;
         location / {
             include /etc/nginx/fastcgi_params;
@@ -47,7 +46,7 @@ http {
 CONF
 nginx -c "$run/nginx.conf"
 
-url=http://127.0.0.1:$port/tvpharmacydispensing.aspx
+url=http://127.0.0.1:8088/tvpharmacydispensing.aspx
 for i in $(seq 120); do
     [ "$(curl -s -o /dev/null -w '%{http_code}' "$url")" = 302 ] && { echo "$url"; exit 0; }
     sleep 1

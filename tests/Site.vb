@@ -2,9 +2,9 @@ Imports System.Net
 Imports System.Text.RegularExpressions
 Imports MySqlConnector
 
-''' <summary>The started site (SITE_URL, else start.sh's address) and its database, as the tests use them.</summary>
+''' <summary>The site that start.sh started and its database, as the tests use them.</summary>
 Public Class Site
-    Public Shared ReadOnly Url As String = If(Environment.GetEnvironmentVariable("SITE_URL"), "http://127.0.0.1:8088/")
+    Public Const Url As String = "http://127.0.0.1:8088/"
     Public Const Page As String = "tvpharmacydispensing.aspx"
     Private Shared ReadOnly ConnectionString As String = XDocument.Load(IO.Path.Combine(AppContext.BaseDirectory, "../../../../src/Web.config")) _
         .Descendants("add").First(Function(e) e.@name = "CAS").@connectionString
