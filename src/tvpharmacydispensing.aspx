@@ -114,13 +114,13 @@
                 </HeaderTemplate>
                 <ItemTemplate>
                     <tr>
-                        <td><%# Eval("BMC_TOKENNO") %></td>
-                        <td><%# Eval("BMC_BILLNO") %></td>
-                        <td><%# Eval("BMD_DATE") %></td>
-                        <td><%# Eval("PT_NO") %></td>
-                        <td><%# Eval("PTC_NAME") %></td>
-                        <td><%# Eval("BMC_DOCTOR") %></td>
-                        <td><%# Eval("BMN_AMOUNT") %></td>
+                        <td><%# HttpUtility.HtmlEncode(Eval("BMC_TOKENNO")) %></td>
+                        <td><%# HttpUtility.HtmlEncode(Eval("BMC_BILLNO")) %></td>
+                        <td><%# HttpUtility.HtmlEncode(Eval("BMD_DATE")) %></td>
+                        <td><%# HttpUtility.HtmlEncode(Eval("PT_NO")) %></td>
+                        <td><%# HttpUtility.HtmlEncode(Eval("PTC_NAME")) %></td>
+                        <td><%# HttpUtility.HtmlEncode(Eval("BMC_DOCTOR")) %></td>
+                        <td><%# HttpUtility.HtmlEncode(Eval("BMN_AMOUNT")) %></td>
                         <td>
                             <asp:Button ID="btnCall" runat="server" CommandName="CallPt" Text="Call" />
                             <input type="hidden" id="hdnPTno" runat="server" value='<%# Eval("PT_NO") %>' />

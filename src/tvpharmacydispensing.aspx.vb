@@ -25,7 +25,6 @@ Public Class TV_TVPharmacyDispensing
         If Not IsPostBack Then
             txtFrom.Value = Date.Now.ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InstalledUICulture)
             txtTo.Value = Date.Now.ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InstalledUICulture)
-            Call FillDdlRooms()
 
             If Request("Module") = "PB" Then
                 Dim _PharmacyBLL As New Cylaza.Mediware.CAS.Domain.PharmacyBLL
@@ -41,6 +40,7 @@ Public Class TV_TVPharmacyDispensing
                 End If
                 Call FillRepeater()
             End If
+            Call FillDdlRooms()
         End If
 
     End Sub
@@ -209,7 +209,7 @@ Public Class TV_TVPharmacyDispensing
 
                 sbheader.AppendLine("<div class='bedshift_popup_lft' id='divLeft' style='width: 68%; float: left;margin-top: -11px; height: 265px; border: 1px solid rgba(53, 79, 24, 0.52); box-shadow: 6px 6px 5px #A19A9A;'>")
                 sbheader.AppendLine("<div class='bedshift_popup_lft' id='divLeft' style='width: 60%; float: left;margin-left: 15px;font-size: 14px;font-weight:bolder;'>")
-                sbheader.AppendLine("<table")
+                sbheader.AppendLine("<table>")
 
                 If Trim(Len(Me.hdnTokenNo.Value) > 0) Then
                     sbheader.AppendLine("<tr>")
@@ -217,8 +217,8 @@ Public Class TV_TVPharmacyDispensing
                     sbheader.AppendLine("</td>")
                     sbheader.AppendLine("<td style='color:red;'>")
                     sbheader.AppendLine("<span class='spnToken'>")
-                    sbheader.AppendLine(hdnTokenNo.Value.Trim())
-                    sbheader.AppendLine("<span>")
+                    sbheader.AppendLine(HttpUtility.HtmlEncode(hdnTokenNo.Value.Trim()))
+                    sbheader.AppendLine("</span>")
                     sbheader.AppendLine("</td>")
                     sbheader.AppendLine("</tr>")
                 End If
@@ -227,7 +227,7 @@ Public Class TV_TVPharmacyDispensing
                 sbheader.AppendLine("</td>")
                 sbheader.AppendLine("<td style='color:red;'>")
                 If Trim(Len(hidBmno.Value) > 0) Then
-                    sbheader.AppendLine(hidBmno.Value.Trim())
+                    sbheader.AppendLine(HttpUtility.HtmlEncode(hidBmno.Value.Trim()))
                 End If
                 sbheader.AppendLine("</td>")
                 sbheader.AppendLine("</tr>")
@@ -237,7 +237,7 @@ Public Class TV_TVPharmacyDispensing
                 sbheader.AppendLine("</td>")
                 sbheader.AppendLine("<td style='color:red;'>")
                 If Trim(Len(hdnPTNo.Value) > 0) Then
-                    sbheader.AppendLine(hdnPTNo.Value.Trim())
+                    sbheader.AppendLine(HttpUtility.HtmlEncode(hdnPTNo.Value.Trim()))
                 End If
                 sbheader.AppendLine("</td>")
                 sbheader.AppendLine("</tr>")
@@ -247,7 +247,7 @@ Public Class TV_TVPharmacyDispensing
                 sbheader.AppendLine("</td>")
                 sbheader.AppendLine("<td style=''>")
                 If Trim(Len(Me.hdnPtname.Value) > 0) Then
-                    sbheader.AppendLine(StrConv(hdnPtname.Value.Trim(), VbStrConv.ProperCase))
+                    sbheader.AppendLine(HttpUtility.HtmlEncode(StrConv(hdnPtname.Value.Trim(), VbStrConv.ProperCase)))
                 End If
                 sbheader.AppendLine("</td>")
                 sbheader.AppendLine("</tr>")
@@ -257,10 +257,10 @@ Public Class TV_TVPharmacyDispensing
                 sbheader.AppendLine("</td>")
                 sbheader.AppendLine("<td>")
                 If Trim(Len(strsex) > 0) Then
-                    sbheader.Append(strsex)
+                    sbheader.Append(HttpUtility.HtmlEncode(strsex))
                 End If
                 If Trim(Len(stage) > 0) Then
-                    sbheader.Append("/" + stage)
+                    sbheader.Append("/" + HttpUtility.HtmlEncode(stage))
                 End If
                 sbheader.AppendLine("</td>")
                 sbheader.AppendLine("</tr>")
@@ -270,7 +270,7 @@ Public Class TV_TVPharmacyDispensing
                 sbheader.AppendLine("</td>")
                 sbheader.AppendLine("<td>")
                 If Trim(Len(stradd1) > 0) Then
-                    sbheader.AppendLine(StrConv(stradd1, VbStrConv.ProperCase))
+                    sbheader.AppendLine(HttpUtility.HtmlEncode(StrConv(stradd1, VbStrConv.ProperCase)))
                 End If
                 sbheader.AppendLine("</td>")
                 sbheader.AppendLine("</tr>")
@@ -279,8 +279,8 @@ Public Class TV_TVPharmacyDispensing
                 sbheader.AppendLine("<td>")
                 sbheader.AppendLine("</td>")
                 sbheader.AppendLine("<td>")
-                If Trim(Len(stradd1) > 0) Then
-                    sbheader.AppendLine(StrConv(stradd2, VbStrConv.ProperCase))
+                If Trim(Len(stradd2) > 0) Then
+                    sbheader.AppendLine(HttpUtility.HtmlEncode(StrConv(stradd2, VbStrConv.ProperCase)))
                 End If
                 sbheader.AppendLine("</td>")
                 sbheader.AppendLine("</tr>")
@@ -289,8 +289,8 @@ Public Class TV_TVPharmacyDispensing
                 sbheader.AppendLine("<td>")
                 sbheader.AppendLine("</td>")
                 sbheader.AppendLine("<td>")
-                If Trim(Len(stradd1) > 0) Then
-                    sbheader.AppendLine(StrConv(stradd3, VbStrConv.ProperCase))
+                If Trim(Len(stradd3) > 0) Then
+                    sbheader.AppendLine(HttpUtility.HtmlEncode(StrConv(stradd3, VbStrConv.ProperCase)))
                 End If
                 sbheader.AppendLine("</td>")
                 sbheader.AppendLine("</tr>")
@@ -301,7 +301,7 @@ Public Class TV_TVPharmacyDispensing
                 sbheader.AppendLine("<div class='bedshift_popup_lft' id='divLeft' style='width: 13%; float: right;margin-top: 2%;padding-right:50px;'>")
                 sbheader.AppendLine("<div style='height: 68px;'>")
                 If Trim(Len(strImage) > 0) Then
-                    sbheader.AppendLine("<img src='" + _HospitalSetting.WebImagePath + "/PatientPhoto/" + strImage + "' style='width:50px;' id='imgPatient'/>")
+                    sbheader.AppendLine("<img src='" + _HospitalSetting.WebImagePath + "/PatientPhoto/" + HttpUtility.HtmlEncode(strImage) + "' style='width:50px;' id='imgPatient'/>")
                 Else
                     sbheader.AppendLine("<img src='img/nophoto.png' style='width:50px;' id='imgPatient'/>")
                 End If
@@ -323,7 +323,7 @@ Public Class TV_TVPharmacyDispensing
                 sbheader.AppendLine("</td>")
                 sbheader.AppendLine("<td style='font-weight:bolder;'>")
                 If Trim(Len(strdoctor) > 0) Then
-                    sbheader.AppendLine(strdoctor)
+                    sbheader.AppendLine(HttpUtility.HtmlEncode(strdoctor))
                 End If
                 sbheader.AppendLine("</td>")
                 sbheader.AppendLine("</tr>")
@@ -335,7 +335,7 @@ Public Class TV_TVPharmacyDispensing
                 If Trim(Len(numamount) > 0) Then
                     sbheader.AppendLine("<span class='spnDispensing'>")
                     sbheader.AppendLine(numamount)
-                    sbheader.AppendLine("</span'>")
+                    sbheader.AppendLine("</span>")
                 End If
                 sbheader.AppendLine("</td>")
                 sbheader.AppendLine("</tr>")
@@ -451,7 +451,7 @@ Public Class TV_TVPharmacyDispensing
                     End If
 
                     For Each dr As DataRow In dt.Rows
-                        sbAuto.AppendLine("<li><a href=""javascript:void(0)"" onclick=""javascript:InsertOutlet('" & dr("OUC_DESC").Replace("'", "\'") & "','" & dr("OU_CODE") & "');"">" & Regex.Replace(dr("OUC_DESC").ToString(), paramData("sFilter").ToString().Replace(".", "\."), "<span style='color:red'>" + paramData("sFilter").ToString() + "</span>", RegexOptions.IgnoreCase) & "</a></li>")
+                        sbAuto.AppendLine("<li><a href=""javascript:void(0)"" onclick=""javascript:InsertOutlet('" & dr("OUC_DESC").Replace("'", "\'") & "','" & dr("OU_CODE") & "');"">" & Regex.Replace(dr("OUC_DESC").ToString(), Regex.Escape(paramData("sFilter").ToString()), "<span style='color:red'>" + HttpUtility.HtmlEncode(paramData("sFilter").ToString()) + "</span>", RegexOptions.IgnoreCase) & "</a></li>")
                     Next
 
                     If dt.Rows.Count > 0 Then
@@ -484,6 +484,9 @@ Public Class TV_TVPharmacyDispensing
 
             Dim _TVDisplaySystemBLL = New TVDisplaySystemBLL
             Dim isValid As Boolean
+            If IsNothing(System.Web.HttpContext.Current.Session("UserCode")) Then
+                Return "F"
+            End If
             isValid = _TVDisplaySystemBLL.TV_SavePatient(paramData("ptno"), paramData("room"), paramData("token"), paramData("bmcslno"))
 
             If isValid Then '------Checks boolean condition

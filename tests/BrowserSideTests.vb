@@ -21,7 +21,7 @@ Public Class BrowserSideTests
     End Function
 
     <Fact>
-    Public Async Function CallDispenseRecordsTheCallAgain() As Task
+    Public Async Function CallDispenseRecordsTheCallAgainForASignedInUserOnly() As Task
         Dim key As String = Site.Seed()
         Dim room As String = CStr(Site.Sql("SELECT TRN_SLNO FROM TV_ROOM WHERE TRC_DISPLAYNAME = @p0", "Room " & key))
         Dim client As HttpClient = Site.NewClient()
@@ -29,5 +29,7 @@ Public Class BrowserSideTests
         Assert.Equal("S", Await Site.CallMethod(client, "CallDispense", "ptno", "PB" & key, "room", room, "token", "TB" & key, "bmcslno", "SB" & key))
         Assert.Equal(1L, CLng(Site.Sql("SELECT COUNT(*) FROM TV_CALL WHERE PT_NO = @p0 AND TRN_SLNO = @p1 AND TCC_TOKENNO = @p2 AND BMC_SLNO = @p3",
                                       "PB" & key, room, "TB" & key, "SB" & key)))
+        Assert.Equal("F", Await Site.CallMethod(Site.NewClient(), "CallDispense", "ptno", "PA" & key, "room", room, "token", "TA" & key, "bmcslno", "SA" & key))
+        Assert.Equal(0L, CLng(Site.Sql("SELECT COUNT(*) FROM TV_CALL WHERE PT_NO = @p0", "PA" & key)))
     End Function
 End Class

@@ -25,6 +25,8 @@ Public Class DispensingTests
         For Each shown As String In {"TA" & key, "BA" & key, "PA" & key, "Anna A" & key.ToLower(), "125.5", "ID='btSave'"}
             Assert.Contains(shown, dispensing)
         Next
+        Assert.Contains("Dr Rao &amp; Dr Iyer", dispensing)
+        Assert.DoesNotContain("Rao & Dr", popUp)
         Assert.Contains("$('#divDispensing').show();$('#divBackground').show();", popUp)
         Assert.Equal(1, Calls(key))
 

@@ -23,7 +23,8 @@ Public Class PageTests
     <Fact>
     Public Async Function OpenedFromPharmacyBillingItShowsTheOutletAndItsPendingBills() As Task
         Dim key As String = Site.Seed()
-        Dim html As String = Await Site.SignIn(Site.NewClient(), "UserCode=U1&phcode=O" & key, Site.Page & "?Module=PB")
+        Dim html As String = Await Site.SignIn(Site.NewClient(), "UserCode=U1&HoCode=L" & key & "&phcode=O" & key, Site.Page & "?Module=PB")
+        Assert.Matches("<option value=""-Select-"">-Select-</option>\s*<option value=""\d+"">Room " & key & "</option>\s*</select>", html)
         Assert.Contains("id=""txtOutlet"" type=""text"" autocomplete=""off"" value=""Outlet " & key & """ disabled=""disabled""", html)
         Assert.Contains("BA" & key, html)
         Assert.Contains("BB" & key, html)

@@ -78,7 +78,7 @@ Public Class Site
                "PA" & key, "ANNA A" & key, "PB" & key, "BEN B" & key)
         For Each bill As String In {"A", "B", "C"}
             Sql("INSERT INTO PHARMACY_BILL (BMC_SLNO, BMC_BILLNO, BMD_DATE, BMC_TOKENNO, OU_CODE, PT_NO, BMC_DOCTOR, BMN_AMOUNT, BMC_DISPENSED)" &
-                   " VALUES (@p0, @p1, @p2, @p3, @p4, @p5, 'Dr Rao', 125.5, @p6)", "S" & bill & key, "B" & bill & key, Date.Today.AddHours(1),
+                   " VALUES (@p0, @p1, @p2, @p3, @p4, @p5, 'Dr Rao & Dr Iyer', 125.5, @p6)", "S" & bill & key, "B" & bill & key, Date.Today.AddHours(1),
                    "T" & bill & key, "O" & key, If(bill = "B", "PB", "PA") & key, If(bill = "C", "Y", "N"))
         Next
         Return key
