@@ -56,9 +56,9 @@ Public Class TV_TVPharmacyDispensing
             End If
 
             ddlRooms.Items.Clear()
-            Dim _dtBedCount As DataTable = _TVDisplaySystemBLL.GetDisplayRoomForEqAndDoc(Session("HoCode"), "", "", "PDR", OutCode)
-            If _dtBedCount.Rows.Count > 0 Then
-                ddlRooms.DataSource = _dtBedCount
+            Dim _dtRooms As DataTable = _TVDisplaySystemBLL.GetDisplayRoomForEqAndDoc(Session("HoCode"), "", "", "PDR", OutCode)
+            If _dtRooms.Rows.Count > 0 Then
+                ddlRooms.DataSource = _dtRooms
                 ddlRooms.DataTextField = "TRC_DISPLAYNAME"
                 ddlRooms.DataValueField = "TRN_SLNO"
                 ddlRooms.DataBind()
@@ -97,7 +97,7 @@ Public Class TV_TVPharmacyDispensing
 
             Dim DispStatu As String = ""
 
-            Dim _dtDoc As DataTable
+            Dim _dtBills As DataTable
 
             Dim Modules As String = ""
 
@@ -117,12 +117,12 @@ Public Class TV_TVPharmacyDispensing
                 Types = "C"
             End If
 
-            _dtDoc = _TVDisplaySystemBLL.GetPharmacyDispensingDetl(dtFrom, dtUp, txtBillNO.Value, OutCode.Trim(), Modules, txtPatientID.Value, txtPatientName.Value, Types)
-            If Not IsNothing(_dtDoc) And _dtDoc.Rows.Count > 0 Then
+            _dtBills = _TVDisplaySystemBLL.GetPharmacyDispensingDetl(dtFrom, dtUp, txtBillNO.Value, OutCode.Trim(), Modules, txtPatientID.Value, txtPatientName.Value, Types)
+            If Not IsNothing(_dtBills) And _dtBills.Rows.Count > 0 Then
 
                 _GenFun.RunScript(Me, "$('#divRpt').css('display', 'block');", True)
                 DivNoContent.Visible = False
-                RptPharmacyDispensing.DataSource = _dtDoc
+                RptPharmacyDispensing.DataSource = _dtBills
                 RptPharmacyDispensing.DataBind()
             Else
                 _GenFun.RunScript(Me, "$('#divRpt').css('display', 'none');", True)
@@ -177,7 +177,7 @@ Public Class TV_TVPharmacyDispensing
         Dim numamount As Double = 0.0
         Dim strImage As String = ""
         Dim _HospitalSetting As New HospitalSettingsDto
-        Dim _bal As New SettingsBLL
+        Dim _SettingsBLL As New SettingsBLL
         If ddlRooms.SelectedIndex <= 0 Then
             _GenFun.RunScript(Me, "ShowError('Warning','Please select room from the dropdown');", True)
             Exit Sub
@@ -192,7 +192,7 @@ Public Class TV_TVPharmacyDispensing
                 hidbmccacr.Value = CType(e.Item.FindControl("hdnbmccacr"), HtmlInputHidden).Value.Trim()
                 hidbmcslno.Value = CType(e.Item.FindControl("hdnbmcslno"), HtmlInputHidden).Value.Trim()
                 hidBmno.Value = CType(e.Item.FindControl("hdnBmno"), HtmlInputHidden).Value.Trim()
-                Dim stage As String = CType(e.Item.FindControl("hdnAge"), HtmlInputHidden).Value.Trim()
+                Dim strage As String = CType(e.Item.FindControl("hdnAge"), HtmlInputHidden).Value.Trim()
                 strsex = CType(e.Item.FindControl("hdnSex"), HtmlInputHidden).Value.Trim()
                 stradd1 = CType(e.Item.FindControl("hdnAdd1"), HtmlInputHidden).Value.Trim()
                 stradd2 = CType(e.Item.FindControl("hdnAdd2"), HtmlInputHidden).Value.Trim()
@@ -202,7 +202,7 @@ Public Class TV_TVPharmacyDispensing
                 strImage = CType(e.Item.FindControl("hdnImage"), HtmlInputHidden).Value.Trim()
                 Dim dtbdnum As New DataTable
                 Dim sbheader As New System.Text.StringBuilder
-                _HospitalSetting = _bal.GetHospitalSettings()
+                _HospitalSetting = _SettingsBLL.GetHospitalSettings()
 
                 sbheader.AppendLine("<h3 class='EntryDivH3'>Pharmacy Dispense Calling</h3>")
                 sbheader.AppendLine("<div>")
@@ -259,8 +259,8 @@ Public Class TV_TVPharmacyDispensing
                 If Trim(Len(strsex) > 0) Then
                     sbheader.Append(HttpUtility.HtmlEncode(strsex))
                 End If
-                If Trim(Len(stage) > 0) Then
-                    sbheader.Append("/" + HttpUtility.HtmlEncode(stage))
+                If Trim(Len(strage) > 0) Then
+                    sbheader.Append("/" + HttpUtility.HtmlEncode(strage))
                 End If
                 sbheader.AppendLine("</td>")
                 sbheader.AppendLine("</tr>")
