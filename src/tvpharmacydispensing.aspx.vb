@@ -78,7 +78,6 @@ Public Class TV_TVPharmacyDispensing
         Dim dtFrom As Date
         Dim OutCode As String = ""
         Dim dtUp As Date
-        Dim CNCode As String
 
         Try
 
@@ -94,8 +93,6 @@ Public Class TV_TVPharmacyDispensing
             If txtOutlet.Value <> "" And hdnOutlet.Value <> "" Then
                 OutCode = hdnOutlet.Value
             End If
-
-            Dim DispStatu As String = ""
 
             Dim _dtBills As DataTable
 
@@ -142,8 +139,6 @@ Public Class TV_TVPharmacyDispensing
 
 #Region "Events"
     Protected Sub btnSearch_Click(sender As Object, e As EventArgs) Handles btnSearch.Click
-        Dim index As Integer = ddlRooms.SelectedIndex
-
         If txtOutlet.Value = "" Then
             _GenFun.RunScript(Me, "ShowError('Warning','Please select Outlet');", True)
         Else
@@ -200,7 +195,6 @@ Public Class TV_TVPharmacyDispensing
                 strdoctor = CType(e.Item.FindControl("hdnDoctor"), HtmlInputHidden).Value.Trim()
                 numamount = CType(e.Item.FindControl("hdnAmount"), HtmlInputHidden).Value.Trim()
                 strImage = CType(e.Item.FindControl("hdnImage"), HtmlInputHidden).Value.Trim()
-                Dim dtbdnum As New DataTable
                 Dim sbheader As New System.Text.StringBuilder
                 _HospitalSetting = _SettingsBLL.GetHospitalSettings()
 
@@ -375,9 +369,6 @@ Public Class TV_TVPharmacyDispensing
                 Return
             End If
 
-            Dim UserId As String = System.Web.HttpContext.Current.Session("UserCode")
-            Dim LocationCode As String = System.Web.HttpContext.Current.Session("HoCode")
-
             isValid = _TVDisplaySystemBLL.TV_SavePatient(Me.hdnPTNo.Value, Me.ddlRooms.SelectedValue.Trim(), Me.hdnTokenNo.Value, Me.hidbmcslno.Value)
 
             If isValid Then '------Checks boolean condition
@@ -425,8 +416,6 @@ Public Class TV_TVPharmacyDispensing
 #Region "WebMethod"
     <System.Web.Services.WebMethod()>
     Public Shared Function LoadAjax(ByVal paramData As Dictionary(Of String, String)) As String
-        Dim _PAssessementBAL As New Cylaza.Mediware.CAS.Domain.PAssessmentBLL
-        Dim _InvestigationBLL As New InvestigationBLL, _InsuranceBLL As New InsuranceBLL
         Dim dt As New DataTable
 
         Dim sbAuto As New System.Text.StringBuilder

@@ -1,4 +1,0 @@
-Namespace Cylaza.Mediware.CAS.Domain
-    Public Class InvestigationBLL
-    End Class
-End Namespace

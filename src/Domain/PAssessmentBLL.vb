@@ -1,4 +1,0 @@
-Namespace Cylaza.Mediware.CAS.Domain
-    Public Class PAssessmentBLL
-    End Class
-End Namespace
