@@ -205,7 +205,7 @@ Public Class TV_TVPharmacyDispensing
                 sbheader.AppendLine("<div class='bedshift_popup_lft' id='divLeft' style='width: 60%; float: left;margin-left: 15px;font-size: 14px;font-weight:bolder;'>")
                 sbheader.AppendLine("<table>")
 
-                If Trim(Len(Me.hdnTokenNo.Value) > 0) Then
+                If Len(Me.hdnTokenNo.Value) > 0 Then
                     sbheader.AppendLine("<tr>")
                     sbheader.AppendLine("<td style='width: 65%;height: 25px;'>Token No.:")
                     sbheader.AppendLine("</td>")
@@ -220,7 +220,7 @@ Public Class TV_TVPharmacyDispensing
                 sbheader.AppendLine("<td style='width: 65%;height: 25px;'>Bill#:")
                 sbheader.AppendLine("</td>")
                 sbheader.AppendLine("<td style='color:red;'>")
-                If Trim(Len(hidBmno.Value) > 0) Then
+                If Len(hidBmno.Value) > 0 Then
                     sbheader.AppendLine(HttpUtility.HtmlEncode(hidBmno.Value.Trim()))
                 End If
                 sbheader.AppendLine("</td>")
@@ -230,7 +230,7 @@ Public Class TV_TVPharmacyDispensing
                 sbheader.AppendLine("<td style='width: 65%;height: 25px;'>Patient#:")
                 sbheader.AppendLine("</td>")
                 sbheader.AppendLine("<td style='color:red;'>")
-                If Trim(Len(hdnPTNo.Value) > 0) Then
+                If Len(hdnPTNo.Value) > 0 Then
                     sbheader.AppendLine(HttpUtility.HtmlEncode(hdnPTNo.Value.Trim()))
                 End If
                 sbheader.AppendLine("</td>")
@@ -240,7 +240,7 @@ Public Class TV_TVPharmacyDispensing
                 sbheader.AppendLine("<td style='width: 65%;height: 25px;'>Name:")
                 sbheader.AppendLine("</td>")
                 sbheader.AppendLine("<td style=''>")
-                If Trim(Len(Me.hdnPtname.Value) > 0) Then
+                If Len(Me.hdnPtname.Value) > 0 Then
                     sbheader.AppendLine(HttpUtility.HtmlEncode(StrConv(hdnPtname.Value.Trim(), VbStrConv.ProperCase)))
                 End If
                 sbheader.AppendLine("</td>")
@@ -250,10 +250,10 @@ Public Class TV_TVPharmacyDispensing
                 sbheader.AppendLine("<td style='width: 65%;height: 25px;'>Gender/Age:")
                 sbheader.AppendLine("</td>")
                 sbheader.AppendLine("<td>")
-                If Trim(Len(strsex) > 0) Then
+                If Len(strsex) > 0 Then
                     sbheader.Append(HttpUtility.HtmlEncode(strsex))
                 End If
-                If Trim(Len(strage) > 0) Then
+                If Len(strage) > 0 Then
                     sbheader.Append("/" + HttpUtility.HtmlEncode(strage))
                 End If
                 sbheader.AppendLine("</td>")
@@ -263,7 +263,7 @@ Public Class TV_TVPharmacyDispensing
                 sbheader.AppendLine("<td style='width: 65%;height: 25px;'>Address:")
                 sbheader.AppendLine("</td>")
                 sbheader.AppendLine("<td>")
-                If Trim(Len(stradd1) > 0) Then
+                If Len(stradd1) > 0 Then
                     sbheader.AppendLine(HttpUtility.HtmlEncode(StrConv(stradd1, VbStrConv.ProperCase)))
                 End If
                 sbheader.AppendLine("</td>")
@@ -273,7 +273,7 @@ Public Class TV_TVPharmacyDispensing
                 sbheader.AppendLine("<td>")
                 sbheader.AppendLine("</td>")
                 sbheader.AppendLine("<td>")
-                If Trim(Len(stradd2) > 0) Then
+                If Len(stradd2) > 0 Then
                     sbheader.AppendLine(HttpUtility.HtmlEncode(StrConv(stradd2, VbStrConv.ProperCase)))
                 End If
                 sbheader.AppendLine("</td>")
@@ -283,7 +283,7 @@ Public Class TV_TVPharmacyDispensing
                 sbheader.AppendLine("<td>")
                 sbheader.AppendLine("</td>")
                 sbheader.AppendLine("<td>")
-                If Trim(Len(stradd3) > 0) Then
+                If Len(stradd3) > 0 Then
                     sbheader.AppendLine(HttpUtility.HtmlEncode(StrConv(stradd3, VbStrConv.ProperCase)))
                 End If
                 sbheader.AppendLine("</td>")
@@ -294,7 +294,7 @@ Public Class TV_TVPharmacyDispensing
 
                 sbheader.AppendLine("<div class='bedshift_popup_lft' id='divLeft' style='width: 13%; float: right;margin-top: 2%;padding-right:50px;'>")
                 sbheader.AppendLine("<div style='height: 68px;'>")
-                If Trim(Len(strImage) > 0) Then
+                If Len(strImage) > 0 Then
                     sbheader.AppendLine("<img src='" + _HospitalSetting.WebImagePath + "/PatientPhoto/" + HttpUtility.HtmlEncode(strImage) + "' style='width:50px;' id='imgPatient'/>")
                 Else
                     sbheader.AppendLine("<img src='img/nophoto.png' style='width:50px;' id='imgPatient'/>")
@@ -316,7 +316,7 @@ Public Class TV_TVPharmacyDispensing
                 sbheader.AppendLine("<td style='width: 15%;height: 25px;'>Doctor:")
                 sbheader.AppendLine("</td>")
                 sbheader.AppendLine("<td style='font-weight:bolder;'>")
-                If Trim(Len(strdoctor) > 0) Then
+                If Len(strdoctor) > 0 Then
                     sbheader.AppendLine(HttpUtility.HtmlEncode(strdoctor))
                 End If
                 sbheader.AppendLine("</td>")
@@ -326,7 +326,7 @@ Public Class TV_TVPharmacyDispensing
                 sbheader.AppendLine("<td style='width: 15%;height: 25px;'>Amount:")
                 sbheader.AppendLine("</td>")
                 sbheader.AppendLine("<td style='font-weight:bolder;'>")
-                If Trim(Len(numamount) > 0) Then
+                If Len(numamount) > 0 Then
                     sbheader.AppendLine("<span class='spnDispensing'>")
                     sbheader.AppendLine(numamount)
                     sbheader.AppendLine("</span>")
@@ -440,7 +440,7 @@ Public Class TV_TVPharmacyDispensing
                     End If
 
                     For Each dr As DataRow In dt.Rows
-                        sbAuto.AppendLine("<li><a href=""javascript:void(0)"" onclick=""javascript:InsertOutlet('" & dr("OUC_DESC").Replace("'", "\'") & "','" & dr("OU_CODE") & "');"">" & Regex.Replace(dr("OUC_DESC").ToString(), Regex.Escape(paramData("sFilter").ToString()), "<span style='color:red'>" + HttpUtility.HtmlEncode(paramData("sFilter").ToString()) + "</span>", RegexOptions.IgnoreCase) & "</a></li>")
+                        sbAuto.AppendLine("<li><a href=""javascript:void(0)"" onclick=""javascript:InsertOutlet('" & dr("OUC_DESC").Replace("'", "\'") & "','" & dr("OU_CODE") & "');"">" & Regex.Replace(dr("OUC_DESC").ToString(), Regex.Escape(paramData("sFilter")), "<span style='color:red'>" + HttpUtility.HtmlEncode(paramData("sFilter")) + "</span>", RegexOptions.IgnoreCase) & "</a></li>")
                     Next
 
                     If dt.Rows.Count > 0 Then
